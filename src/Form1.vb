@@ -443,7 +443,7 @@ Public Partial Class Form1
         AllowRev = ReadIni("SETTING", "AllowRev", settingIniFile)
         AllowRevFlg = ReadIni("SETTING", "AllowRevFlg", settingIniFile)
         '対象プログラムか（AD，EcoNavi，PM）
-        AllowPRG = ReadIni("SETTING", "AllowPRG", settingIniFile)
+        AllowPRG = Val(ReadIni("SETTING", "AllowPRG", settingIniFile))
         '有効期限
         AllowDate = ReadIni("SETTING", "AllowDate", settingIniFile)
         '実行後チェック
