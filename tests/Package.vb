@@ -52,6 +52,13 @@ Public Class Package
         Return full
     End Function
 
+    ' An AD-1/EcoNavi install under Temp: exes\cmninfo.ini, registered as CG2000.exe's folder.
+    Public Function Product(name As String, version As String) As String
+        MakeFile("product/exes/cmninfo.ini", "[SystemInfo]" & vbCrLf & "PRODUCT_NAME=" & name & vbCrLf & "PRODUCT_VER=" & version)
+        AppPath("CG2000.exe", Path.Combine(Temp, "product") & "\")
+        Return Path.Combine(Temp, "product")
+    End Function
+
     ' The install folder that the program reads from HKLM's App Paths key of the exe.
     Public Shared Sub AppPath(exe As String, value As String)
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(AppPaths & "\" & exe)
@@ -82,6 +89,7 @@ Public Class Package
         Form?.Dispose()
         File.Delete(Path.Combine(Folder, "setting.ini"))
         File.Delete(Archive)
+        File.Delete(Path.Combine(Folder, "7za.exe"))
         Directory.Delete(Temp, True)
         Registry.LocalMachine.DeleteSubKeyTree(AppPaths, False)
     End Sub

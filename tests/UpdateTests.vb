@@ -1,0 +1,90 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text
+Imports Xunit
+
+Public Class UpdateTests
+
+    Const Shortcut As String = "/PMﾗｲｾﾝｽ管理ﾂｰﾙ.lnk"
+
+    ' Presses 更新 with the package folder as the current folder, as when the exe starts there.
+    Private Shared Sub Update(p As Package, Optional with7za As Boolean = True)
+        If with7za Then
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "7za.exe"), Path.Combine(Package.Folder, "7za.exe"))
+        End If
+        Dim before As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Package.Folder
+        Try
+            p.Click("Button2_Click")
+        Finally
+            Environment.CurrentDirectory = before
+        End Try
+    End Sub
+
+    ' Runs 7za, from Debian's p7zip-full, in the given folder.
+    Private Shared Sub SevenZip(folder As String, args As String)
+        Dim psi As New ProcessStartInfo("7za", args) With {.WorkingDirectory = folder, .UseShellExecute = False, .RedirectStandardOutput = True}
+        Using run As Process = Process.Start(psi)
+            run.StandardOutput.ReadToEnd()
+            run.WaitForExit()
+            Assert.Equal(0, run.ExitCode)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExtractsTheArchiveMakesTheShortcutAndStartsAfterBoot()
+        Using p As New Package("AllowPRG=1", "AllowAD1Ver=<2015>", "AllowRev=<A>", "Password=common",
+                               "EndMsg=更新しました|再起動してください", "AfterBoot={path}\after.sh")
+            Dim product As String = p.Product("MADRIC AD-1", "2015A")
+            p.Show()
+            Assert.True(p.Form.Button2.Enabled)
+
+            ' The archive, made with the program's built-in password.
+            Dim pass As String = GetType(update_cab.Form1).GetField("Pass", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p.Form)
+            p.MakeFile("stage/exes/new.txt", "new")
+            File.WriteAllText(p.MakeFile("stage/after.sh"), "#!/bin/sh" & vbLf & "echo ""$0"" > """ & product & "/booted""" & vbLf)
+            Process.Start("chmod", "+x """ & Path.Combine(p.Temp, "stage/after.sh") & """").WaitForExit()
+            File.Delete(Package.Archive)
+            SevenZip(Path.Combine(p.Temp, "stage"), "a -p" & pass & " """ & Package.Archive & """ exes after.sh")
+
+            Update(p)
+
+            Assert.Equal("new", File.ReadAllText(Path.Combine(product, "exes/new.txt")))
+            Assert.Equal({"使用期限を経過したため実行できません。",
+                          "OSの種別を確認できないため続行できません。中止します。",
+                          "「ライセンス管理ツール」の" & vbCrLf & "ショートカットを作成します。",
+                          "対象フォルダが見つからないため、" & vbCrLf & "デスクトップに作成します。",
+                          "更新しました" & vbCrLf & "再起動してください"}, p.Messages)
+
+            ' The shortcut: the header, then the target, working folder and icon as UTF-16 strings.
+            Dim link As Byte() = File.ReadAllBytes(Shortcut)
+            File.Delete(Shortcut)
+            Assert.Equal(&H4C, BitConverter.ToInt32(link, 0))
+            Dim target As String = product & "\Program\ExWebLiMan.exe"
+            Dim folder As String = Path.GetDirectoryName(target)
+            Assert.EndsWith(ChrW(target.Length) & target & ChrW(folder.Length) & folder & ChrW(target.Length) & target & ChrW(0) & ChrW(0),
+                            Encoding.Unicode.GetString(link))
+
+            Dim booted As String = Path.Combine(product, "booted")
+            For wait As Integer = 1 To 100
+                If File.Exists(booted) Then Exit For
+                Threading.Thread.Sleep(50)
+            Next
+            Assert.Equal(product & "/after.sh", File.ReadAllText(booted).Trim())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StopsWithoutTheArchiveOr7za()
+        Using p As New Package("AllowPRG=1", "AllowAD1Ver=<2015>", "AllowRev=<A>")
+            Dim product As String = p.Product("MADRIC AD-1", "2015A")
+            p.Show()
+            Update(p, with7za:=False)
+            File.Delete(Package.Archive)
+            Update(p)
+            Assert.Equal({"使用期限を経過したため実行できません。", "解凍プログラムが見つかりません", "圧縮ファイルが見つかりません"}, p.Messages)
+            Assert.Equal({"cmninfo.ini"}, Directory.GetFiles(Path.Combine(product, "exes")).Select(AddressOf Path.GetFileName))
+        End Using
+    End Sub
+
+End Class
