@@ -1,11 +1,8 @@
 ' Stand-in for the Windows Script Host's WScript.Shell COM object, which Mono does not have:
 ' CreateObject("WScript.Shell") makes this class through its ProgId. Only the members that
 ' MakeShortcut calls are here; Save writes a Windows shortcut (.lnk) file.
-Imports System.IO
-Imports System.Text
-Imports System.Runtime.InteropServices
 
-<ProgId("WScript.Shell")>
+<Runtime.InteropServices.ProgId("WScript.Shell")>
 Public Class WshShell
 
     Public Function CreateShortcut(ByVal PathLink As String) As WshShortcut
@@ -34,7 +31,7 @@ Public Class WshShortcut
             Flags = Flags Or &H4
         End If
 
-        Using w As New BinaryWriter(File.Create(FullName))
+        Using w As New IO.BinaryWriter(IO.File.Create(FullName))
             ' ShellLinkHeader: size, class id, flags, attributes, three times, file size, icon
             ' index, show command (normal), hot key and reserved fields.
             w.Write(&H4CUI)
@@ -56,9 +53,9 @@ Public Class WshShortcut
 
     End Sub
 
-    Private Shared Sub WriteString(ByVal w As BinaryWriter, ByVal Value As String)
+    Private Shared Sub WriteString(ByVal w As IO.BinaryWriter, ByVal Value As String)
         w.Write(CUShort(Value.Length))
-        w.Write(Encoding.Unicode.GetBytes(Value))
+        w.Write(Text.Encoding.Unicode.GetBytes(Value))
     End Sub
 
 End Class

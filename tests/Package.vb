@@ -1,10 +1,6 @@
-Imports System.IO
-Imports System.Reflection
-Imports Microsoft.Win32
-
 ' A package as the program finds it under dotnet test: Application.StartupPath is the test host's
-' folder, so setting.ini and the archive are written there and removed after. Form1 is shown as the
-' program shows it; a timer reads and closes its message boxes and answers the Browse dialog.
+' folder, so setting.ini and the archive are written there and removed after. A timer reads and
+' closes Form1's message boxes and answers its Browse dialog.
 Public Class Package
     Implements IDisposable
 
@@ -32,9 +28,11 @@ Public Class Package
         Answer.Start()
     End Sub
 
+    ' Shown modally, so the window that the expiry refusal closes is hidden, not disposed, and its
+    ' handlers (Browse among them, which owns a dialog) can still be run on it.
     Public Function Show() As update_cab.Form1
         Form = New update_cab.Form1()
-        Form.Show()
+        Form.ShowDialog()
         Return Form
     End Function
 

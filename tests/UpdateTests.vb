@@ -1,8 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports System.Text
-Imports Xunit
-
 Public Class UpdateTests
 
     Const Shortcut As String = "/PMﾗｲｾﾝｽ管理ﾂｰﾙ.lnk"

@@ -1,7 +1,4 @@
-Imports System.IO
-Imports Xunit
-
-Public Class StartTests
+Public Class WindowTests
 
     <Fact>
     Public Sub ShowsTheSettingsAndRefusesAfterTheExpiryDay()
@@ -11,7 +8,6 @@ Public Class StartTests
             Assert.Equal("コメントです", f.Label7.Text)
             Assert.Equal("Madric EcoNaviフォルダ", f.Label1.Text)
             Assert.Equal({"使用期限を経過したため実行できません。"}, p.Messages)
-            Assert.True(f.IsDisposed)
         End Using
     End Sub
 
@@ -50,6 +46,24 @@ Public Class StartTests
         Assert.Equal({"２重起動はできません。", Expired},
             Refusals(Sub(p) target = Running(p, Process.GetCurrentProcess().ProcessName), "AllowPRG=4"))
         target.Kill()
+    End Sub
+
+    <Fact>
+    Public Sub InfoShowsThe7ZipLicence()
+        Using p As New Package("AllowPRG=1")
+            p.Show()
+            p.Click("Button4_Click")
+            Assert.Contains("「7-zip」のライセンスは「GNU LGPL」に準拠します。", p.Messages.Last())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelClosesTheWindow()
+        Using p As New Package()
+            p.Form = New update_cab.Form1()
+            p.Click("Button1_Click")
+            Assert.True(p.Form.IsDisposed)
+        End Using
     End Sub
 
 End Class
