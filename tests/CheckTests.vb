@@ -1,5 +1,8 @@
 Public Class CheckTests
 
+    ' A built assembly with a version resource, standing for PMAGIC_P.exe.
+    Shared ReadOnly BuiltExe As String = GetType(update_cab.Form1).Assembly.Location
+
     <Fact>
     Public Sub ADFindsTheProductInTheRegistryAndAllowsTheUpdate()
         Using p As New Package("AllowPRG=1", "AllowAD1Ver=<2014><2015>", "AllowRev=<A>", "OverWriteFile=\exes\cmninfo.ini")
@@ -34,11 +37,11 @@ Public Class CheckTests
         Assert.Equal("対象製品のフォルダではありません", ADCheck(Nothing, Nothing, "AllowPRG=1"))
     End Sub
 
-    ' A PRESEN MAGIC install under Temp\pm, registered as PMAGIC_P.exe's folder: a copy of a built
-    ' assembly stands for the exe, in the folder that the registered path names.
+    ' A PRESEN MAGIC install under Temp\pm, registered as PMAGIC_P.exe's folder, with the exe in
+    ' Presen\ and the edition's DLL in Bin\.
     Private Shared Function PMCheck(p As Package, registered As String, edition As String) As update_cab.Form1
         Dim exe As String = p.MakeFile("pm/Presen/PMAGIC_P.exe")
-        File.Copy(GetType(update_cab.Form1).Assembly.Location, exe, True)
+        File.Copy(BuiltExe, exe, True)
         p.MakeFile("pm/Bin/" & edition)
         Package.AppPath("PMAGIC_P.exe", Path.Combine(p.Temp, "pm") & registered)
         Return p.Show()
@@ -46,7 +49,7 @@ Public Class CheckTests
 
     <Fact>
     Public Sub PMReadsTheVersionAndEditionOfTheInstalledExe()
-        Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(GetType(update_cab.Form1).Assembly.Location)
+        Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(BuiltExe)
         Using p As New Package("AllowPRG=4", "AllowPMVerType=1", "AllowPMVer=" & version.ProductVersion, "AllowPMType=3")
             Dim f As update_cab.Form1 = PMCheck(p, "\Presen\", "RUSP95cp.dll")
             Assert.Equal(Path.Combine(p.Temp, "pm"), f.TextBox1.Text)
@@ -58,7 +61,7 @@ Public Class CheckTests
 
     <Fact>
     Public Sub PMRefusesOtherVersionsAndFolders()
-        Dim major As Integer = FileVersionInfo.GetVersionInfo(GetType(update_cab.Form1).Assembly.Location).ProductMajorPart
+        Dim major As Integer = FileVersionInfo.GetVersionInfo(BuiltExe).ProductMajorPart
         Using p As New Package("AllowPRG=4", "AllowPMVerType=1", "AllowPMVer=99.9", "AllowPMType=4")
             Dim f As update_cab.Form1 = PMCheck(p, "\Presen", "RUSP95cd.dll")
             Assert.EndsWith("  デモ版", f.Label3.Text)

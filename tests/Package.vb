@@ -7,6 +7,8 @@ Public Class Package
     Public Shared ReadOnly Folder As String = Application.StartupPath
     Public Shared ReadOnly Archive As String = Path.Combine(Folder, "update.7z")
     Const AppPaths As String = "Software\Microsoft\Windows\CurrentVersion\App Paths"
+    ' The expiry refusal that every start shows, as no package here sets an AllowDate ahead.
+    Public Const Expired As String = "使用期限を経過したため実行できません。"
 
     Public ReadOnly Temp As String = Path.Combine(Path.GetTempPath(), "updatecab-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Messages As New List(Of String)
@@ -52,9 +54,10 @@ Public Class Package
 
     ' An AD-1/EcoNavi install under Temp: exes\cmninfo.ini, registered as CG2000.exe's folder.
     Public Function Product(name As String, version As String) As String
+        Dim folder As String = Path.Combine(Temp, "product")
         MakeFile("product/exes/cmninfo.ini", "[SystemInfo]" & vbCrLf & "PRODUCT_NAME=" & name & vbCrLf & "PRODUCT_VER=" & version)
-        AppPath("CG2000.exe", Path.Combine(Temp, "product") & "\")
-        Return Path.Combine(Temp, "product")
+        AppPath("CG2000.exe", folder & "\")
+        Return folder
     End Function
 
     ' The install folder that the program reads from HKLM's App Paths key of the exe.

@@ -45,7 +45,7 @@ Public Class UpdateTests
             Update(p)
 
             Assert.Equal("new", File.ReadAllText(Path.Combine(product, "exes/new.txt")))
-            Assert.Equal({"使用期限を経過したため実行できません。",
+            Assert.Equal({Package.Expired,
                           "OSの種別を確認できないため続行できません。中止します。",
                           "「ライセンス管理ツール」の" & vbCrLf & "ショートカットを作成します。",
                           "対象フォルダが見つからないため、" & vbCrLf & "デスクトップに作成します。",
@@ -77,7 +77,7 @@ Public Class UpdateTests
             Update(p, with7za:=False)
             File.Delete(Package.Archive)
             Update(p)
-            Assert.Equal({"使用期限を経過したため実行できません。", "解凍プログラムが見つかりません", "圧縮ファイルが見つかりません"}, p.Messages)
+            Assert.Equal({Package.Expired, "解凍プログラムが見つかりません", "圧縮ファイルが見つかりません"}, p.Messages)
             Assert.Equal({"cmninfo.ini"}, Directory.GetFiles(Path.Combine(product, "exes")).Select(AddressOf Path.GetFileName))
         End Using
     End Sub

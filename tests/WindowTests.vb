@@ -7,7 +7,7 @@ Public Class WindowTests
             Assert.Equal("差分更新テスト", f.Text)
             Assert.Equal("コメントです", f.Label7.Text)
             Assert.Equal("Madric EcoNaviフォルダ", f.Label1.Text)
-            Assert.Equal({"使用期限を経過したため実行できません。"}, p.Messages)
+            Assert.Equal({Package.Expired}, p.Messages)
         End Using
     End Sub
 
@@ -18,7 +18,7 @@ Public Class WindowTests
         Return Process.Start(exe, "30")
     End Function
 
-    ' Messages of a start of the package that Action sets up, then the one after the expiry check.
+    ' The messages that Form1 shows on a start of the package, after setup has prepared it.
     Private Shared Function Refusals(setup As Action(Of Package), ParamArray settings As String()) As List(Of String)
         Using p As New Package(settings)
             setup(p)
@@ -29,21 +29,19 @@ Public Class WindowTests
 
     <Fact>
     Public Sub RefusesWithItsMessage()
-        Const Expired As String = "使用期限を経過したため実行できません。"
-
-        Assert.Equal({"設定ファイルが見つかりません", Expired, "ファイルが見つかりません"},
+        Assert.Equal({"設定ファイルが見つかりません", Package.Expired, "ファイルが見つかりません"},
             Refusals(Sub(p) File.Delete(Path.Combine(Package.Folder, "setting.ini"))))
 
-        Assert.Equal({Expired, "ファイルが見つかりません"}, Refusals(Sub(p) File.Delete(Package.Archive), "AllowPRG=1"))
-        Assert.Equal({Expired}, Refusals(Sub(p) Return, "AllowPRG=1", "AllowDate=" & Date.Today.AddDays(-1).ToString("yyyy/MM/dd")))
+        Assert.Equal({Package.Expired, "ファイルが見つかりません"}, Refusals(Sub(p) File.Delete(Package.Archive), "AllowPRG=1"))
+        Assert.Equal({Package.Expired}, Refusals(Sub(p) Return, "AllowPRG=1", "AllowDate=" & Date.Today.AddDays(-1).ToString("yyyy/MM/dd")))
 
         Dim target As Process = Nothing
-        Assert.Equal({"AD-1/EcoNaviの起動中は実行できません", Expired},
+        Assert.Equal({"AD-1/EcoNaviの起動中は実行できません", Package.Expired},
             Refusals(Sub(p) target = Running(p, "DATAMAN"), "AllowPRG=5"))
         target.Kill()
-        Assert.Equal({Expired}, Refusals(Sub(p) target = Running(p, "DATAMAN"), "AllowPRG=5", "AllowInUsing=TRUE"))
+        Assert.Equal({Package.Expired}, Refusals(Sub(p) target = Running(p, "DATAMAN"), "AllowPRG=5", "AllowInUsing=TRUE"))
         target.Kill()
-        Assert.Equal({"２重起動はできません。", Expired},
+        Assert.Equal({"２重起動はできません。", Package.Expired},
             Refusals(Sub(p) target = Running(p, Process.GetCurrentProcess().ProcessName), "AllowPRG=4"))
         target.Kill()
     End Sub
