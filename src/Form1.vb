@@ -288,8 +288,8 @@ Public Partial Class Form1
         Dim vTypeExeName As String = "7za.exe"
         Dim args As String
 
-        ' These relative names resolve against the current directory, not the startup folder
-        ' checked on load.
+        ' The archive and 7za.exe are looked up in the startup folder, as checked on load.
+        ChDir(Application.StartupPath)
         If File.Exists(ArchFile) = False Then
             MsgBox("圧縮ファイルが見つかりません")
             Exit Sub
@@ -326,10 +326,17 @@ Public Partial Class Form1
         '終了するまで待機する
         p.WaitForExit()
 
-        ' Label11 is filled only by CheckLicenseMode, which runs only on the PRESEN MAGIC path.
-        ' For other products it stays "-", so the registry is not written and a message is shown.
-        ChangeLicenseMode()
-        MakeShortcut()
+        ' 7-Zip returns 0 only when the extraction succeeded.
+        If p.ExitCode <> 0 Then
+            MsgBox("解凍に失敗しました")
+            Exit Sub
+        End If
+
+        ' The license mode and its tool's shortcut belong to PRESEN MAGIC alone.
+        If AllowPRG = 4 Then
+            ChangeLicenseMode()
+            MakeShortcut()
+        End If
 
         ' A "|" in EndMsg becomes a line break.
         MsgBox(Replace(EndMsg, "|", vbCrLf))
@@ -437,8 +444,8 @@ Public Partial Class Form1
         AllowEcoVer = ReadIni("SETTING", "AllowEcoVer", settingIniFile)
         'PM
         AllowPMVer = ReadIni("SETTING", "AllowPMVer", settingIniFile)
-        AllowPMVerType = ReadIni("SETTING", "AllowPMVerType", settingIniFile)
-        AllowPMType = ReadIni("SETTING", "AllowPMType", settingIniFile)
+        AllowPMVerType = Val(ReadIni("SETTING", "AllowPMVerType", settingIniFile))
+        AllowPMType = Val(ReadIni("SETTING", "AllowPMType", settingIniFile))
         'RevもしくはPMタイプチェック
         AllowRev = ReadIni("SETTING", "AllowRev", settingIniFile)
         AllowRevFlg = ReadIni("SETTING", "AllowRevFlg", settingIniFile)

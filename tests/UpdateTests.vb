@@ -27,7 +27,7 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Public Sub ExtractsTheArchiveMakesTheShortcutAndStartsAfterBoot()
+    Public Sub ExtractsTheArchiveAndStartsAfterBoot()
         Using p As New Package("AllowPRG=1", "AllowAD1Ver=<2015>", "AllowRev=<A>", "Password=common",
                                "EndMsg=更新しました|再起動してください", "AfterBoot={path}\after.sh")
             Dim product As String = p.Product("MADRIC AD-1", "2015A")
@@ -45,20 +45,9 @@ Public Class UpdateTests
             Update(p)
 
             Assert.Equal("new", File.ReadAllText(Path.Combine(product, "exes/new.txt")))
-            Assert.Equal({Package.Expired,
-                          "OSの種別を確認できないため続行できません。中止します。",
-                          "「ライセンス管理ツール」の" & vbCrLf & "ショートカットを作成します。",
-                          "対象フォルダが見つからないため、" & vbCrLf & "デスクトップに作成します。",
-                          "更新しました" & vbCrLf & "再起動してください"}, p.Messages)
-
-            ' The shortcut: the header, then the target, working folder and icon as UTF-16 strings.
-            Dim link As Byte() = File.ReadAllBytes(Shortcut)
-            File.Delete(Shortcut)
-            Assert.Equal(&H4C, BitConverter.ToInt32(link, 0))
-            Dim target As String = product & "\Program\ExWebLiMan.exe"
-            Dim folder As String = Path.GetDirectoryName(target)
-            Assert.EndsWith(ChrW(target.Length) & target & ChrW(folder.Length) & folder & ChrW(target.Length) & target & ChrW(0) & ChrW(0),
-                            Encoding.Unicode.GetString(link))
+            ' The license mode and its tool's shortcut are PRESEN MAGIC's alone.
+            Assert.Equal({Package.Expired, "更新しました" & vbCrLf & "再起動してください"}, p.Messages)
+            Assert.False(File.Exists(Shortcut))
 
             Dim booted As String = Path.Combine(product, "booted")
             For wait As Integer = 1 To 100
@@ -69,15 +58,41 @@ Public Class UpdateTests
         End Using
     End Sub
 
+    ' PRESEN MAGIC's update makes its license tool's shortcut; its check needs a Windows system
+    ' folder, so Button5's handler makes it here.
     <Fact>
-    Public Sub StopsWithoutTheArchiveOr7za()
+    Public Sub MakesTheLicenseToolsShortcut()
+        Using p As New Package("AllowPRG=4")
+            Package.AppPath("PMAGIC_P.exe", p.Temp & "\Program")
+            p.Show()
+            p.Click("Button5_Click")
+            Assert.Equal({Package.Expired,
+                          "「ライセンス管理ツール」の" & vbCrLf & "ショートカットを作成します。",
+                          "対象フォルダが見つからないため、" & vbCrLf & "デスクトップに作成します。"}, p.Messages)
+
+            ' The shortcut: the header, then the target, working folder and icon as UTF-16 strings.
+            Dim link As Byte() = File.ReadAllBytes(Shortcut)
+            File.Delete(Shortcut)
+            Assert.Equal(&H4C, BitConverter.ToInt32(link, 0))
+            Dim target As String = p.Temp & "\Program\ExWebLiMan.exe"
+            Dim folder As String = Path.GetDirectoryName(target)
+            Assert.EndsWith(ChrW(target.Length) & target & ChrW(folder.Length) & folder & ChrW(target.Length) & target & ChrW(0) & ChrW(0),
+                            Encoding.Unicode.GetString(link))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StopsWithoutTheArchiveOr7zaOrWhenExtractionFails()
         Using p As New Package("AllowPRG=1", "AllowAD1Ver=<2015>", "AllowRev=<A>")
             Dim product As String = p.Product("MADRIC AD-1", "2015A")
             p.Show()
             Update(p, with7za:=False)
             File.Delete(Package.Archive)
             Update(p)
-            Assert.Equal({Package.Expired, "解凍プログラムが見つかりません", "圧縮ファイルが見つかりません"}, p.Messages)
+            ' 7za is there now; the archive is empty, so it is no 7-Zip archive.
+            File.WriteAllText(Package.Archive, "")
+            Update(p, with7za:=False)
+            Assert.Equal({Package.Expired, "解凍プログラムが見つかりません", "圧縮ファイルが見つかりません", "解凍に失敗しました"}, p.Messages)
             Assert.Equal({"cmninfo.ini"}, Directory.GetFiles(Path.Combine(product, "exes")).Select(AddressOf Path.GetFileName))
         End Using
     End Sub
