@@ -67,10 +67,11 @@ Public Class CheckTests
             Assert.EndsWith("  デモ版", f.Label3.Text)
             Assert.Equal("更新対象ではありません(V)", f.Label4.Text)
         End Using
-        ' Without AllowPMVerType, AllowPMVer is a list; without AllowPMType, no edition is allowed.
+        ' Without AllowPMVerType, AllowPMVer is a list.
         Using p As New Package("AllowPRG=4", "AllowPMVer=<9><10>", "AllowPMType=4")
             Assert.Equal("更新対象ではありません(V)", PMCheck(p, "\Presen", "RUSP95cs.dll").Label4.Text)
         End Using
+        ' Without AllowPMType, no edition is allowed.
         Using p As New Package("AllowPRG=4", "AllowPMVerType=2", "AllowPMVer=<" & major & ">")
             Dim f As update_cab.Form1 = PMCheck(p, "\Presen", "RUSP95cs.dll")
             Assert.EndsWith("  スクール版", f.Label3.Text)

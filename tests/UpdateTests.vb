@@ -2,18 +2,12 @@ Public Class UpdateTests
 
     Const Shortcut As String = "/PMﾗｲｾﾝｽ管理ﾂｰﾙ.lnk"
 
-    ' Presses 更新 with the package folder as the current folder, as when the exe starts there.
+    ' Presses 更新, with 7za.exe put into the package folder first.
     Private Shared Sub Update(p As Package, Optional with7za As Boolean = True)
         If with7za Then
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "7za.exe"), Path.Combine(Package.Folder, "7za.exe"))
         End If
-        Dim before As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = Package.Folder
-        Try
-            p.Click("Button2_Click")
-        Finally
-            Environment.CurrentDirectory = before
-        End Try
+        p.Click("Button2_Click")
     End Sub
 
     ' Runs 7za, from Debian's p7zip-full, in the given folder.
