@@ -67,15 +67,15 @@ Public Partial Class Form1
         Me.Text = Title
         Label7.Text = Comment
         ' AllowPRG values: 1 AD-1, 2 EcoNavi, 3 both, 4 PRESEN MAGIC, 5 KING･CAD･2000.
-        If AllowPRG = "1" Then
+        If AllowPRG = 1 Then
             Label1.Text = "MADRIC･AD-1フォルダ"
-        ElseIf AllowPRG = "2" Then
+        ElseIf AllowPRG = 2 Then
             Label1.Text = "Madric EcoNaviフォルダ"
-        ElseIf AllowPRG = "3" Then
+        ElseIf AllowPRG = 3 Then
             Label1.Text = "MADRIC･AD-1/Madric EcoNaviフォルダ"
-        ElseIf AllowPRG = "4" Then
+        ElseIf AllowPRG = 4 Then
             Label1.Text = "PRESEN MAGICフォルダ"
-        ElseIf AllowPRG = "5" Then
+        ElseIf AllowPRG = 5 Then
             Label1.Text = "KING･CAD･2000フォルダ"
         End If
 
@@ -210,17 +210,13 @@ Public Partial Class Form1
     End Sub
 
     Public Function ReadIni(ByVal secName As String, ByVal KeyName As String, ByVal fileName As String) As String
-        Dim ret As String
 
         Dim sb As New System.Text.StringBuilder()
         ' Values longer than 127 characters are truncated. A missing key returns "".
         sb.Capacity = 128
         GetPrivateProfileString(secName, KeyName, "", sb, sb.Capacity, fileName)
 
-        ret = sb.ToString()
-        sb = Nothing
-
-        Return ret
+        Return sb.ToString()
 
     End Function
 
@@ -243,7 +239,7 @@ Public Partial Class Form1
 
         'AD-1対象品かチェック
         If Label5.Text.IndexOf("AD-1") >= 0 Then
-            If AllowPRG = "1" Or AllowPRG = "3" Then
+            If AllowPRG = 1 Or AllowPRG = 3 Then
                 AllowVer = AllowAD1Ver
             Else
                 Label4.Text = "対象製品ではありません"
@@ -251,7 +247,7 @@ Public Partial Class Form1
                 Exit Sub
             End If
         ElseIf Label5.Text.IndexOf("EcoNavi") >= 0 Then
-            If AllowPRG = "2" Or AllowPRG = "3" Then
+            If AllowPRG = 2 Or AllowPRG = 3 Then
                 AllowVer = AllowEcoVer
             Else
                 Label4.Text = "対象製品ではありません"
@@ -651,7 +647,7 @@ Public Partial Class Form1
 
 
         ' Before version 10 the edition DLLs are in "Bin" instead of "Program".
-        If Val(PM_Mver) < 10 Then
+        If PM_Mver < 10 Then
             TargetPath = Replace(TargetPath, "Program", "Bin")
         End If
 
