@@ -223,9 +223,9 @@ Public Partial Class Form1
     Sub ADVerChk()
 
         ' AD-1 and EcoNavi keep their product info in exes\cmninfo.ini.
-        Dim settingIniFile As String = TextBox1.Text & "\exes\" & "cmninfo.ini"
+        Dim cmnInfoFile As String = TextBox1.Text & "\exes\" & "cmninfo.ini"
 
-        If File.Exists(settingIniFile) = False Then
+        If File.Exists(cmnInfoFile) = False Then
             Label5.Text = "-"
             Label3.Text = "-"
             Label4.Text = "対象製品のフォルダではありません"
@@ -234,8 +234,8 @@ Public Partial Class Form1
         End If
 
         'stringデータ取得
-        Label5.Text = ReadIni("SystemInfo", "PRODUCT_NAME", settingIniFile)
-        Label3.Text = ReadIni("SystemInfo", "PRODUCT_VER", settingIniFile)
+        Label5.Text = ReadIni("SystemInfo", "PRODUCT_NAME", cmnInfoFile)
+        Label3.Text = ReadIni("SystemInfo", "PRODUCT_VER", cmnInfoFile)
 
         'AD-1対象品かチェック
         If Label5.Text.IndexOf("AD-1") >= 0 Then
@@ -281,7 +281,7 @@ Public Partial Class Form1
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
         Dim UpdatePath As String = TextBox1.Text
-        Dim vTypeExeName As String = "7za.exe"
+        Dim extractorExeName As String = "7za.exe"
         Dim args As String
 
         ' The archive and 7za.exe are looked up in the startup folder, as checked on load.
@@ -291,7 +291,7 @@ Public Partial Class Form1
             Exit Sub
         End If
 
-        If File.Exists(vTypeExeName) = False Then
+        If File.Exists(extractorExeName) = False Then
             MsgBox("解凍プログラムが見つかりません")
             Exit Sub
         End If
@@ -312,7 +312,7 @@ Public Partial Class Form1
 
         'コマンドラインを作成する
         Dim psi As New System.Diagnostics.ProcessStartInfo()
-        psi.FileName = vTypeExeName
+        psi.FileName = extractorExeName
         psi.Arguments = args
         psi.WindowStyle = ProcessWindowStyle.Hidden
 
@@ -571,15 +571,15 @@ Public Partial Class Form1
 
     Private Sub PMVerChk()
 
-        Dim settingExe As String = TextBox1.Text & "\Program\" & "PMAGIC_P.exe"
+        Dim productExe As String = TextBox1.Text & "\Program\" & "PMAGIC_P.exe"
 
         ' PM_Mver from LoadPMPath only chooses the folder. It is replaced by the exe's real major
         ' version below.
         If PM_Mver < 10 Then
-            settingExe = TextBox1.Text & "\Presen\" & "PMAGIC_P.exe"
+            productExe = TextBox1.Text & "\Presen\" & "PMAGIC_P.exe"
         End If
 
-        If File.Exists(settingExe) = False Then
+        If File.Exists(productExe) = False Then
             Label5.Text = "-"
             Label3.Text = "-"
             Label4.Text = "対象製品のフォルダではありません"
@@ -587,7 +587,7 @@ Public Partial Class Form1
             Exit Sub
         End If
 
-        Dim Fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(settingExe)
+        Dim Fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(productExe)
 
         'stringデータ取得
         PM_Mver = Fvi.ProductMajorPart
@@ -669,8 +669,8 @@ Public Partial Class Form1
 
     Private Sub KCCheck()
 
-        Dim settingExe As String = TextBox1.Text & "\EXES\kc2000.exe"
-        If File.Exists(settingExe) = False Then
+        Dim productExe As String = TextBox1.Text & "\EXES\kc2000.exe"
+        If File.Exists(productExe) = False Then
             Label5.Text = "-"
             Label3.Text = "-"
             Label4.Text = "対象製品のフォルダではありません"
@@ -680,7 +680,7 @@ Public Partial Class Form1
 
         Label5.Text = "KING･CAD･2000"
         Dim LastModDate As Date
-        LastModDate = File.GetLastWriteTime(settingExe)
+        LastModDate = File.GetLastWriteTime(productExe)
         ' KING･CAD･2000 has no version file here, so the exe's last-write time falling inside this
         ' fixed window is the only sign of version 4.0. Any other time disables the update.
         If LastModDate > "2013/8/1" And LastModDate < "2014/12/1" Then
@@ -749,24 +749,24 @@ Environment.SpecialFolder.System).Substring(0, 3)
 
     Private Sub ChangeLicenseMode()
 
-        Dim strTmp As String
+        Dim subKeyName As String
 
         If Label11.Text = "64bit" Then
-            strTmp = "SOFTWARE\WOW6432Node\ralvatra\PRESEN MAGIC"
+            subKeyName = "SOFTWARE\WOW6432Node\ralvatra\PRESEN MAGIC"
         ElseIf Label11.Text = "32bit" Then
-            strTmp = "SOFTWARE\ralvatra\PRESEN MAGIC"
+            subKeyName = "SOFTWARE\ralvatra\PRESEN MAGIC"
         Else
-            strTmp = ""
+            subKeyName = ""
         End If
 
-        If strTmp = "" Then
+        If subKeyName = "" Then
             MsgBox("OSの種別を確認できないため続行できません。中止します。", , "確認")
         Else
             Dim rkCurrentKey As RegistryKey
 
             ' CreateSubKey creates the key if it is missing. Writing under HKLM needs
             ' administrator rights.
-            rkCurrentKey = Registry.LocalMachine.CreateSubKey(strTmp)
+            rkCurrentKey = Registry.LocalMachine.CreateSubKey(subKeyName)
             rkCurrentKey.SetValue("ActivationType", "WEB")
             rkCurrentKey.Close()
         End If
@@ -783,30 +783,30 @@ Environment.SpecialFolder.System).Substring(0, 3)
 
         Dim ShellObject
         Dim LinkObject
-        Dim ProgramName As String
+        Dim LinkFolder As String
 
         ShellObject = CreateObject("WScript.Shell")
-        ProgramName = Environment.GetFolderPath(Environment.SpecialFolder.CommonStartMenu)
+        LinkFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonStartMenu)
 
         ' A "Documents" path is the older All Users layout with the Japanese program folder name.
         ' A "ProgramData" path uses "Programs".
-        If InStr(ProgramName, "Documents") > 0 Then
-            ProgramName = ProgramName & "\プログラム\PRESEN MAGIC"
+        If InStr(LinkFolder, "Documents") > 0 Then
+            LinkFolder = LinkFolder & "\プログラム\PRESEN MAGIC"
         Else
-            If InStr(ProgramName, "ProgramData") > 0 Then
-                ProgramName = ProgramName & "\Programs\PRESEN MAGIC"
+            If InStr(LinkFolder, "ProgramData") > 0 Then
+                LinkFolder = LinkFolder & "\Programs\PRESEN MAGIC"
             End If
         End If
 
         ' If the start-menu folder is missing, the shortcut goes on the common desktop.
-        If Not System.IO.Directory.Exists(ProgramName) Then
+        If Not System.IO.Directory.Exists(LinkFolder) Then
 
             MsgBox("対象フォルダが見つからないため、" & vbCrLf & "デスクトップに作成します。")
-            ProgramName = Environment.GetFolderPath(Environment.SpecialFolder.CommonDesktopDirectory)
+            LinkFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonDesktopDirectory)
 
         End If
 
-        LinkObject = ShellObject.CreateShortcut(ProgramName & "\PMﾗｲｾﾝｽ管理ﾂｰﾙ.lnk")
+        LinkObject = ShellObject.CreateShortcut(LinkFolder & "\PMﾗｲｾﾝｽ管理ﾂｰﾙ.lnk")
         With LinkObject
             ' The target is always under "\Program", whatever PM_Mver is.
             .targetpath = TextBox1.Text & "\Program" & "\ExWebLiMan.exe"
